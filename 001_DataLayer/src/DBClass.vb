@@ -1,0 +1,25 @@
+''' <summary>
+''' Thin wrapper over the MDB module, so every instance shares one module-level connection.
+''' </summary>
+Public Class DBClass
+
+    Public Sub InsertAttack(ByVal ipaddress As String, ByVal plugin As Integer, ByVal attackdate As Date)
+
+        MDBInsertIP(ipaddress, plugin, attackdate)
+
+
+    End Sub
+
+    Public Function CheckIP(ByVal IPAddress As String, ByVal TimeThreshold As Integer) As Long
+
+        Return MDBCheckIP(IPAddress, TimeThreshold)
+
+
+    End Function
+
+    Public Sub CheckDB()
+
+        MDBTestConnection()
+
+    End Sub
+End Class
