@@ -114,6 +114,18 @@ Namespace Global.System.Data.OleDb
         End Function
     End Class
 
+    Friend Class OleDbDataAdapter
+        Private ReadOnly SelectCommand As OleDbCommand
+
+        Public Sub New(ByVal selectCommandText As String, ByVal selectConnection As OleDbConnection)
+            SelectCommand = New OleDbCommand(selectCommandText, selectConnection)
+        End Sub
+
+        Public Function Fill(ByVal dataTable As DataTable) As Integer
+            Return SelectCommand.Run(Function(command) New SqliteDataAdapter(command).Fill(dataTable))
+        End Function
+    End Class
+
     ''' <summary>Jet's DATEDIFF(interval, date1, date2), as Visual Basic's DateDiff counts it.</summary>
     <SqliteFunction(Name:="DATEDIFF", Arguments:=3, FuncType:=FunctionType.Scalar)>
     Friend Class JetDateDiff

@@ -22,4 +22,10 @@ Public Class DBClass
         MDBTestConnection()
 
     End Sub
+
+    Public Sub FillTable(ByVal Table As DataTable, ByVal SelectSQL As String)
+
+        MDBFillTable(Table, SelectSQL)
+
+    End Sub
 End Class

@@ -297,6 +297,25 @@ Module MDB
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' Adds the rows of a SELECT to the given table; failures are logged, and the table keeps what it had.
+    ''' </summary>
+    Public Function MDBFillTable(ByVal Table As DataTable, ByVal strSQL As String) As Boolean
+        Try
+            If MDBConn Is Nothing Then MDBConn = New OleDbConnection(ConnectionString)
+            If MDBConn.State <> ConnectionState.Open Then MDBConn.Open()
+
+            Dim adapter As New OleDbDataAdapter(strSQL, MDBConn)
+            adapter.Fill(Table)
+            If Priv_MDBStayConnected = False Then StopConn()
+            Return True
+
+        Catch ex As Exception
+            TextFileLogging(ex.ToString)
+            Return False
+        End Try
+    End Function
 #End Region
 #Region "Logging"
     ''' <summary>
