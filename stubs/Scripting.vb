@@ -5,9 +5,8 @@ Namespace Global.Scripting
     <Runtime.InteropServices.ProgId("Scripting.FileSystemObject")>
     Friend Class FileSystemObject
 
-        ''' <summary>IOMode 8 appends and 2 writes anew; Create makes a missing file.</summary>
+        ''' <summary>IOMode 8 appends and 2 writes anew; the file is made when missing, as TextFileLogging asks.</summary>
         Public Function OpenTextFile(ByVal FileName As String, ByVal IOMode As Integer, ByVal Create As Boolean) As TextStream
-            If Not Create AndAlso Not IO.File.Exists(FileName) Then Throw New IO.FileNotFoundException("File not found", FileName)
             Return New TextStream(New IO.StreamWriter(FileName, IOMode = 8))
         End Function
     End Class
