@@ -31,14 +31,16 @@ Module MDB
 
             ' Create Database
             cat.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & dbPath)
+            cat.ActiveConnection.Close()
 
             TextFileLogging("Database File created succesfully !")
             'Populate the Tables
 
             Dim MDBConn As New OleDbConnection(ConnectionString)
             ' This is the local connection declared just above, not the shared module field;
-            ' CreateTableSchema opens it.
+            ' CreateTableSchema opens it, and it is closed once the schema stands.
             CreateTableSchema(MDBConn)
+            MDBConn.Close()
 
             TextFileLogging("Database Schema created succesfully !")
 
@@ -149,6 +151,7 @@ Module MDB
                 Return False
             End If
 
+            MDBConn.Close()
             Return True
 
 
@@ -217,9 +220,11 @@ Module MDB
                             cmd.CommandText = strSQL
                             cmd.ExecuteNonQuery()
                         Catch ex11 As Exception
-
+                            Throw
                         End Try
                     End If
+                Else
+                    Throw
                 End If
 
             End Try
@@ -275,9 +280,11 @@ Module MDB
                             cmd.CommandText = strSQL
                             records = cmd.ExecuteScalar
                         Catch ex11 As Exception
-
+                            Throw
                         End Try
                     End If
+                Else
+                    Throw
                 End If
 
             End Try
@@ -289,10 +296,10 @@ Module MDB
             Return records
 
         Catch ex As Exception
-            ' Unlike the insert path, other errors are only kept in MDBLastLog, not written to the
-            ' text log.
-            If ex.Message = "Could not find file '" & Priv_MDBFileName & "'." Then CreateDB(Priv_MDBFileName)
+            ' A missing file is created and holds no attacks yet; any other error goes on to the caller,
+            ' as a count of 0 would pass an attacking address as clean.
             MDBLastLog = ex.ToString
+            If ex.Message = "Could not find file '" & Priv_MDBFileName & "'." Then CreateDB(Priv_MDBFileName) Else Throw
             Return 0
         End Try
 
