@@ -91,8 +91,8 @@ Module MDB
             cmd = New OleDbCommand(strSQL, MDBConn)
             cmd.ExecuteNonQuery()
 
-        Catch ex2 As OleDbException
-            TextFileLogging(ex2.ToString)
+        Catch ex As OleDbException
+            TextFileLogging(ex.ToString)
         End Try
     End Sub
 
@@ -124,16 +124,13 @@ Module MDB
 #Region "PUBLIC FUNC"
     Public Function MDBTestConnection() As Boolean
         Try
-            Dim strConnection As String
             Dim MDBConn As OleDbConnection
 
             If Priv_MDBFileName = "" Then
                 TextFileLogging("Missing parameters")
                 Return False
             End If
-            strConnection = ConnectionString()
-
-            MDBConn = New OleDbConnection(strConnection)
+            MDBConn = New OleDbConnection(ConnectionString())
 
             If CheckDBExistance(MDBConn) = False Then
 
@@ -219,7 +216,7 @@ Module MDB
                         Try
                             cmd.CommandText = strSQL
                             cmd.ExecuteNonQuery()
-                        Catch ex11 As Exception
+                        Catch ex As Exception
                             Throw
                         End Try
                     End If
@@ -279,7 +276,7 @@ Module MDB
                         Try
                             cmd.CommandText = strSQL
                             records = cmd.ExecuteScalar
-                        Catch ex11 As Exception
+                        Catch ex As Exception
                             Throw
                         End Try
                     End If
